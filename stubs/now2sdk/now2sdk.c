@@ -251,3 +251,247 @@ void now2sdk_reader_container_get(void *reader, char *buf, int bufLen) { put_tex
 int64_t now2sdk_reader_bitrate_get(void *reader) { return ((Probe *)reader)->bitrate; }
 int64_t now2sdk_reader_audio_bitrate_get(void *reader) { return ((Probe *)reader)->audio_bitrate; }
 int now2sdk_reader_audio_channels_get(void *reader) { return ((Probe *)reader)->audio_channels; }
+
+/* ---- license: a licence server stand-in that always refuses ---- */
+
+ACCEPT(license_initialize, const char *licenseData)
+int now2sdk_license_is_licensed(const char *moduleName) { return 0; }
+void now2sdk_license_get_update_expiration_date(const char *moduleName, char *buf, int bufLen) { put_text(buf, bufLen, ""); }
+void now2sdk_license_get_issued_to(const char *moduleName, char *buf, int bufLen) { put_text(buf, bufLen, ""); }
+
+/* ---- live, output: one stand-in device with one channel and a few formats ---- */
+
+static const char *const device_formats[] = { "HD1080 25p", "HD1080 50i", "HD720 50p" };
+#define FORMAT_COUNT ((int)(sizeof device_formats / sizeof device_formats[0]))
+
+static void device_name(const char *kind, int index, char *name, int nameLen, char *desc, int descLen)
+{
+    char text[64];
+    snprintf(text, sizeof text, "Stand-in %s", kind);
+    put_text(name, nameLen, index == 0 ? text : "");
+    put_text(desc, descLen, index == 0 ? "A device of the engine stand-in; it carries no signal" : "");
+}
+
+static void channel_name(int deviceIndex, int channelIndex, char *name, int nameLen)
+{
+    put_text(name, nameLen, deviceIndex == 0 && channelIndex == 0 ? "Channel 1" : "");
+}
+
+static void format_name(int deviceIndex, int channelIndex, int formatIndex, char *name, int nameLen)
+{
+    int known = deviceIndex == 0 && channelIndex == 0 && formatIndex >= 0 && formatIndex < FORMAT_COUNT;
+    put_text(name, nameLen, known ? device_formats[formatIndex] : "");
+}
+
+#define DEVICE_PART(part, kind) \
+    PLAIN_OBJECT(part) \
+    void now2sdk_##part##_device_get_count(void *obj, int *count) { *count = 1; } \
+    void now2sdk_##part##_device_get_by_index(void *obj, int index, char *name, int nameLen, char *desc, int descLen) \
+    { device_name(kind, index, name, nameLen, desc, descLen); } \
+    void now2sdk_##part##_device_channel_get_count(void *obj, int deviceIndex, int *count) { *count = deviceIndex == 0; } \
+    void now2sdk_##part##_device_channel_get_by_index(void *obj, int deviceIndex, int channelIndex, char *name, int nameLen) \
+    { channel_name(deviceIndex, channelIndex, name, nameLen); } \
+    void now2sdk_##part##_format_get_count(void *obj, int deviceIndex, int channelIndex, int *count) \
+    { *count = deviceIndex == 0 && channelIndex == 0 ? FORMAT_COUNT : 0; } \
+    void now2sdk_##part##_format_get_by_index(void *obj, int deviceIndex, int channelIndex, int formatIndex, char *name, int nameLen) \
+    { format_name(deviceIndex, channelIndex, formatIndex, name, nameLen); } \
+    ACCEPT(part##_device_set, void *obj, int deviceIndex) \
+    ACCEPT(part##_device_channel_set, void *obj, int channelIndex) \
+    ACCEPT(part##_format_set, void *obj, int formatIndex) \
+    ACCEPT(part##_start, void *obj) \
+    ACCEPT(part##_stop, void *obj) \
+    ACCEPT(part##_set_props, void *obj, const char *key, const char *value)
+
+DEVICE_PART(live, "capture")
+ACCEPT(live_set_video_format, void *live, VideoFormatProps props)
+ACCEPT(live_set_audio_format, void *live, AudioFormatProps props)
+
+DEVICE_PART(output, "output")
+ACCEPT(output_set_source, void *output, void *source)
+
+/* ---- recorder: counts the time recorded; writes no media ---- */
+
+typedef struct { Clock clock; char file[4096]; double fps; } Recorder;
+
+void *now2sdk_recorder_create(void) { return calloc(1, sizeof(Recorder)); }
+void now2sdk_recorder_destroy(void *recorder) { free(recorder); }
+ACCEPT(recorder_set_source, void *recorder, void *source)
+void now2sdk_recorder_file_name_set(void *recorder, const char *filename) { put_text(((Recorder *)recorder)->file, sizeof ((Recorder *)recorder)->file, filename); }
+
+void now2sdk_recorder_start(void *recorder)
+{
+    Recorder *r = recorder;
+    r->clock.rate = 1;
+    if (r->file[0] && r->clock.status == 0) clock_run(&r->clock, 0, 1);
+}
+
+void now2sdk_recorder_pause(void *recorder, int pause)
+{
+    Recorder *r = recorder;
+    if (r->clock.status != 0 && (r->clock.status == 1) == (pause != 0)) clock_run(&r->clock, clock_pos(&r->clock), pause ? 2 : 1);
+}
+
+void now2sdk_recorder_stop(void *recorder)
+{
+    Recorder *r = recorder;
+    clock_run(&r->clock, clock_pos(&r->clock), 0);
+}
+
+void now2sdk_recorder_status_get(void *recorder, int *status) { *status = ((Recorder *)recorder)->clock.status; }
+ACCEPT(recorder_set_props, void *recorder, const char *key, const char *value)
+void now2sdk_recorder_set_video_format(void *recorder, VideoFormatProps props) { ((Recorder *)recorder)->fps = props.fps; }
+ACCEPT(recorder_set_audio_format, void *recorder, AudioFormatProps props)
+ACCEPT(recorder_custom_set, void *recorder, const char *params_str)
+
+void now2sdk_recorder_get_stats(void *recorder, int64_t *fileSizeInBytes, double *durationWrittenMs, int *droppedFrames, int *bufferedFrames, char *timecode, int tcLen)
+{
+    Recorder *r = recorder;
+    struct stat st;
+    *durationWrittenMs = clock_pos(&r->clock);
+    *fileSizeInBytes = r->file[0] && stat(r->file, &st) == 0 ? st.st_size : 0;
+    *droppedFrames = *bufferedFrames = 0;
+    put_timecode(timecode, tcLen, *durationWrittenMs, r->fps);
+}
+
+/* ---- replay: a recording clock at 25 fps and a position held within it ---- */
+
+#define REPLAY_FPS 25.0
+
+typedef struct { Clock recording; Clock play; int has_path; } Replay;
+
+static double replay_length(Replay *r) { return clock_pos(&r->recording); }
+
+static double replay_pos(Replay *r)
+{
+    double pos = clock_pos(&r->play), length = replay_length(r);
+    return pos < 0 ? 0 : pos > length ? length : pos;
+}
+
+static void replay_move(Replay *r, double ms)
+{
+    double length = replay_length(r);
+    clock_run(&r->play, ms < 0 ? 0 : ms > length ? length : ms, r->play.status);
+}
+
+void *now2sdk_replay_create(void)
+{
+    Replay *r = calloc(1, sizeof(Replay));
+    r->recording.rate = r->play.rate = 1;
+    return r;
+}
+
+void now2sdk_replay_destroy(void *rep) { free(rep); }
+void now2sdk_replay_set_record_path(void *rep, const char *directory, const char *prefix) { ((Replay *)rep)->has_path = directory && directory[0]; }
+ACCEPT(replay_set_export_path, void *rep, const char *directory, const char *prefix)
+
+int now2sdk_replay_start_recording(void *rep)
+{
+    Replay *r = rep;
+    if (!r->has_path) return 0;
+    if (r->recording.status != 1) clock_run(&r->recording, replay_length(r), 1);
+    return 1;
+}
+
+void now2sdk_replay_stop_recording(void *rep) { clock_run(&((Replay *)rep)->recording, replay_length(rep), 0); }
+
+void now2sdk_replay_clear_recording(void *rep)
+{
+    Replay *r = rep;
+    clock_run(&r->recording, 0, 0);
+    clock_run(&r->play, 0, 0);
+}
+
+void now2sdk_replay_play(void *rep) { clock_run(&((Replay *)rep)->play, replay_pos(rep), 1); }
+void now2sdk_replay_pause(void *rep) { clock_run(&((Replay *)rep)->play, replay_pos(rep), 2); }
+ACCEPT(replay_set_mode_live, void *rep)
+ACCEPT(replay_set_mode_trim, void *rep)
+
+void now2sdk_replay_set_speed(void *rep, double speed)
+{
+    Replay *r = rep;
+    replay_move(r, replay_pos(r));
+    r->play.rate = speed;
+}
+
+void now2sdk_replay_pos_set(void *rep, int frameIndex) { replay_move(rep, frameIndex * 1000.0 / REPLAY_FPS); }
+void now2sdk_replay_pos_set_ms(void *rep, double ms) { replay_move(rep, ms); }
+
+void now2sdk_replay_pos_set_tc(void *rep, const char *tc)
+{
+    int h, m, s, f;
+    if (tc && sscanf(tc, "%d:%d:%d:%d", &h, &m, &s, &f) == 4)
+        replay_move(rep, ((h * 60 + m) * 60 + s) * 1000.0 + f * 1000.0 / REPLAY_FPS);
+}
+
+static int ms_to_frame(double ms) { return (int)floor(ms * REPLAY_FPS / 1000.0 + 1e-6); }
+
+void now2sdk_replay_step_forward(void *rep, int frames) { replay_move(rep, (ms_to_frame(replay_pos(rep)) + frames) * 1000.0 / REPLAY_FPS); }
+void now2sdk_replay_step_backward(void *rep, int frames) { replay_move(rep, (ms_to_frame(replay_pos(rep)) - frames) * 1000.0 / REPLAY_FPS); }
+int now2sdk_replay_total_frames_get(void *rep) { return ms_to_frame(replay_length(rep)); }
+double now2sdk_replay_duration_get(void *rep) { return replay_length(rep); }
+int now2sdk_replay_current_frame_get(void *rep) { return ms_to_frame(replay_pos(rep)); }
+double now2sdk_replay_pos_ms_get(void *rep) { return replay_pos(rep); }
+void now2sdk_replay_timecode_get(void *rep, char *buf, int bufLen) { put_timecode(buf, bufLen, replay_pos(rep), REPLAY_FPS); }
+
+int now2sdk_replay_export_range(void *rep, int inFrame, int outFrame, const char *outFilePath)
+{
+    return 0 <= inFrame && inFrame < outFrame && outFrame <= now2sdk_replay_total_frames_get(rep);
+}
+
+int now2sdk_replay_export_range_ms(void *rep, double inMs, double outMs, const char *outFilePath)
+{
+    return 0 <= inMs && inMs < outMs && outMs <= replay_length(rep);
+}
+
+/* ---- stream, stream play: no network traffic ---- */
+
+typedef struct { int status; int has_url; int has_source; } Stream;
+
+void *now2sdk_stream_create(void) { return calloc(1, sizeof(Stream)); }
+void now2sdk_stream_destroy(void *str) { free(str); }
+void now2sdk_stream_url_set(void *str, const char *url) { ((Stream *)str)->has_url = url && url[0]; }
+ACCEPT(stream_key_set, void *str, const char *key)
+void now2sdk_stream_object(void *str, void *source) { ((Stream *)str)->has_source = source != NULL; }
+ACCEPT(stream_set_props, void *str, const char *key, const char *value)
+
+int now2sdk_stream_start(void *str)
+{
+    Stream *s = str;
+    if (s->has_url && s->has_source) s->status = 1;
+    return s->status == 1;
+}
+
+void now2sdk_stream_stop(void *str) { ((Stream *)str)->status = 0; }
+void now2sdk_stream_status_get(void *str, int *status) { *status = ((Stream *)str)->status; }
+
+void *now2sdk_streamplay_create(void) { return calloc(1, sizeof(Stream)); }
+void now2sdk_streamplay_destroy(void *sp) { free(sp); }
+void now2sdk_streamplay_url_set(void *sp, const char *url) { now2sdk_stream_url_set(sp, url); }
+void now2sdk_streamplay_play(void *sp) { if (((Stream *)sp)->has_url) ((Stream *)sp)->status = 1; }
+void now2sdk_streamplay_stop(void *sp) { ((Stream *)sp)->status = 0; }
+void now2sdk_streamplay_status_get(void *sp, int *status) { *status = ((Stream *)sp)->status; }
+ACCEPT(streamplay_set_props, void *sp, const char *key, const char *value)
+
+/* ---- convert: checks what it is given; writes no media ---- */
+
+typedef struct { int status; int has_path; int inputs; double progress; } Convert;
+
+void *now2sdk_convert_create(void) { return calloc(1, sizeof(Convert)); }
+void now2sdk_convert_destroy(void *conv) { free(conv); }
+void now2sdk_convert_set_file_path(void *conv, const char *filePath) { ((Convert *)conv)->has_path = filePath && filePath[0]; }
+void now2sdk_convert_add_input_file(void *conv, const char *filePath) { if (filePath && filePath[0]) ((Convert *)conv)->inputs++; }
+void now2sdk_convert_clear_input_files(void *conv) { ((Convert *)conv)->inputs = 0; }
+
+int now2sdk_convert_start(void *conv)
+{
+    Convert *c = conv;
+    int ok = c->has_path && c->inputs > 0;
+    c->status = 0;
+    c->progress = ok ? 100 : 0;
+    return ok;
+}
+
+void now2sdk_convert_stop(void *conv) { ((Convert *)conv)->status = 0; }
+void now2sdk_convert_status_get(void *conv, int *status) { *status = ((Convert *)conv)->status; }
+double now2sdk_convert_progress_get(void *conv) { return ((Convert *)conv)->progress; }
+ACCEPT(convert_set_props, void *conv, const char *key, const char *value)
