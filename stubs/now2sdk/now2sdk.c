@@ -495,3 +495,141 @@ void now2sdk_convert_stop(void *conv) { ((Convert *)conv)->status = 0; }
 void now2sdk_convert_status_get(void *conv, int *status) { *status = ((Convert *)conv)->status; }
 double now2sdk_convert_progress_get(void *conv) { return ((Convert *)conv)->progress; }
 ACCEPT(convert_set_props, void *conv, const char *key, const char *value)
+
+/* ---- mixer, switcher, multiview: nothing is drawn ---- */
+
+PLAIN_OBJECT(mixer)
+ACCEPT(mixer_add_layer, void *mixer, const char *layerId, void *source)
+ACCEPT(mixer_remove_layer, void *mixer, const char *layerId)
+ACCEPT(mixer_set_layer_pos, void *mixer, const char *layerId, float x, float y)
+ACCEPT(mixer_set_layer_size, void *mixer, const char *layerId, float w, float h)
+ACCEPT(mixer_set_layer_alpha, void *mixer, const char *layerId, int alpha)
+ACCEPT(mixer_set_layer_visible, void *mixer, const char *layerId, int visible)
+ACCEPT(mixer_set_layer_z_index, void *mixer, const char *layerId, int zIndex)
+ACCEPT(mixer_set_layer_audio, void *mixer, const char *layerId, int audioEnabled, int gain)
+ACCEPT(mixer_set_video_format, void *mixer, VideoFormatProps props)
+ACCEPT(mixer_add_dsk, void *mixer, const char *layerId, void *fillSource, void *keySource)
+ACCEPT(mixer_add_image, void *mixer, const char *layerId, const char *filePath)
+ACCEPT(mixer_set_layer_border_radius, void *mixer, const char *layerId, int radiusPercent)
+
+PLAIN_OBJECT(switcher)
+ACCEPT(switcher_set_preview, void *switcher, void *source)
+ACCEPT(switcher_set_program, void *switcher, void *source)
+ACCEPT(switcher_cut, void *switcher)
+ACCEPT(switcher_fade, void *switcher, int durationMs)
+ACCEPT(switcher_wipe, void *switcher, int durationMs, int wipeType)
+ACCEPT(switcher_set_cg, void *switcher, void *cgSource)
+ACCEPT(switcher_set_props, void *switcher, const char *key, const char *value)
+
+PLAIN_OBJECT(multiview)
+ACCEPT(multiview_setup_grid, void *mv, int orientation, int baseCount)
+ACCEPT(multiview_set_pvw_source, void *mv, void *source)
+ACCEPT(multiview_set_pgm_source, void *mv, void *source)
+ACCEPT(multiview_set_grid_pos, void *mv, void *source, int row, int col, int size, const char *name)
+ACCEPT(multiview_remove_grid_pos, void *mv, int row, int col)
+ACCEPT(multiview_set_grid_pgm, void *mv, int row, int col)
+ACCEPT(multiview_set_grid_pvw, void *mv, int row, int col)
+ACCEPT(multiview_clear_tally, void *mv, int row, int col)
+ACCEPT(multiview_set_grid_name, void *mv, int row, int col, const char *name)
+
+/* ---- signal: a colour or a readable image ---- */
+
+static int readable(const char *path)
+{
+    FILE *f = path && path[0] ? fopen(path, "rb") : NULL;
+    if (f) fclose(f);
+    return f != NULL;
+}
+
+typedef struct { int has_color; char image[4096]; } Signal;
+
+void *now2sdk_signal_create(void) { return calloc(1, sizeof(Signal)); }
+void now2sdk_signal_destroy(void *sig) { free(sig); }
+void now2sdk_signal_set_color(void *sig, const char *hex) { ((Signal *)sig)->has_color = hex && hex[0]; }
+void now2sdk_signal_set_image(void *sig, const char *path) { put_text(((Signal *)sig)->image, sizeof ((Signal *)sig)->image, path); }
+int now2sdk_signal_start(void *sig) { return ((Signal *)sig)->has_color || readable(((Signal *)sig)->image); }
+ACCEPT(signal_stop, void *sig)
+
+/* ---- stinger: a probed clip that plays once for its length ---- */
+
+typedef struct { Probe probe; double started; int status; } Stinger;
+
+void *now2sdk_stinger_create(void) { return calloc(1, sizeof(Stinger)); }
+void now2sdk_stinger_destroy(void *st) { free(st); }
+
+int now2sdk_stinger_load(void *st, const char *path, int targetWidth, int targetHeight, double fps)
+{
+    ((Stinger *)st)->status = 0;
+    return probe(&((Stinger *)st)->probe, path);
+}
+
+void now2sdk_stinger_clear(void *st) { memset(st, 0, sizeof(Stinger)); }
+
+void now2sdk_stinger_play_once(void *st)
+{
+    Stinger *s = st;
+    s->status = s->probe.ok;
+    s->started = now_ms();
+}
+
+void now2sdk_stinger_stop(void *st) { ((Stinger *)st)->status = 0; }
+
+void now2sdk_stinger_status_get(void *st, int *status)
+{
+    Stinger *s = st;
+    if (s->status == 1 && now_ms() - s->started >= s->probe.duration_ms) s->status = 0;
+    *status = s->status;
+}
+
+/* ---- animation: a template is a readable JSON file ---- */
+
+PLAIN_OBJECT(animation)
+int now2sdk_animation_load_template(void *anim, int layerId, const char *jsonPath) { return readable(jsonPath); }
+ACCEPT(animation_update, void *anim, int layerId, const char *key, const char *value)
+ACCEPT(animation_update_image, void *anim, int layerId, const char *assetId, const char *imagePath)
+ACCEPT(animation_update_color, void *anim, int layerId, const char *layerName, const char *hexColor1, const char *hexColor2, const char *propertyName)
+ACCEPT(animation_add_marker, void *anim, int layerId, const char *name, int frame)
+ACCEPT(animation_play, void *anim, int layerId)
+ACCEPT(animation_stop, void *anim, int layerId)
+ACCEPT(animation_close, void *anim, int layerId)
+
+/* ---- character: keeps the text of the XML file it loads ---- */
+
+typedef struct { char *xml; size_t size; } Character;
+
+void *now2sdk_character_create(void) { return calloc(1, sizeof(Character)); }
+
+void now2sdk_character_destroy(void *ch)
+{
+    free(((Character *)ch)->xml);
+    free(ch);
+}
+
+void now2sdk_character_load_from_xml(void *ch, const char *filePath)
+{
+    Character *c = ch;
+    FILE *f = filePath ? fopen(filePath, "rb") : NULL;
+    free(c->xml);
+    c->xml = NULL;
+    c->size = 0;
+    if (!f) return;
+    fseek(f, 0, SEEK_END);
+    long size = ftell(f);
+    rewind(f);
+    c->xml = malloc(size > 0 ? (size_t)size : 1);
+    c->size = fread(c->xml, 1, size > 0 ? (size_t)size : 0, f);
+    fclose(f);
+}
+
+void now2sdk_character_save_to_xml(void *ch, const char *filePath)
+{
+    Character *c = ch;
+    FILE *f = filePath ? fopen(filePath, "wb") : NULL;
+    if (!f) return;
+    if (c->size) fwrite(c->xml, 1, c->size, f);
+    fclose(f);
+}
+
+ACCEPT(character_show_item, void *ch, const char *idOrGroup, int show)
+ACCEPT(character_remove, void *ch, const char *id)
+ACCEPT(character_force_update, void *ch)
