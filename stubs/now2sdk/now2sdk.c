@@ -313,7 +313,12 @@ ACCEPT(output_set_source, void *output, void *source)
 
 typedef struct { Clock clock; char file[4096]; double fps; } Recorder;
 
-void *now2sdk_recorder_create(void) { return calloc(1, sizeof(Recorder)); }
+void *now2sdk_recorder_create(void)
+{
+    Recorder *r = calloc(1, sizeof(Recorder));
+    r->clock.rate = 1;
+    return r;
+}
 void now2sdk_recorder_destroy(void *recorder) { free(recorder); }
 ACCEPT(recorder_set_source, void *recorder, void *source)
 void now2sdk_recorder_file_name_set(void *recorder, const char *filename) { put_text(((Recorder *)recorder)->file, sizeof ((Recorder *)recorder)->file, filename); }
@@ -321,7 +326,6 @@ void now2sdk_recorder_file_name_set(void *recorder, const char *filename) { put_
 void now2sdk_recorder_start(void *recorder)
 {
     Recorder *r = recorder;
-    r->clock.rate = 1;
     if (r->file[0] && r->clock.status == 0) clock_run(&r->clock, 0, 1);
 }
 
@@ -361,17 +365,15 @@ typedef struct { Clock recording; Clock play; int has_path; } Replay;
 
 static double replay_length(Replay *r) { return clock_pos(&r->recording); }
 
-static double replay_pos(Replay *r)
-{
-    double pos = clock_pos(&r->play), length = replay_length(r);
-    return pos < 0 ? 0 : pos > length ? length : pos;
-}
-
-static void replay_move(Replay *r, double ms)
+static double replay_clamp(Replay *r, double ms)
 {
     double length = replay_length(r);
-    clock_run(&r->play, ms < 0 ? 0 : ms > length ? length : ms, r->play.status);
+    return ms < 0 ? 0 : ms > length ? length : ms;
 }
+
+static double replay_pos(Replay *r) { return replay_clamp(r, clock_pos(&r->play)); }
+
+static void replay_move(Replay *r, double ms) { clock_run(&r->play, replay_clamp(r, ms), r->play.status); }
 
 void *now2sdk_replay_create(void)
 {
