@@ -42,9 +42,8 @@ Public Class Form1
                     reader.Open(item)
                     Dim duration As Double = reader.GetDurationMs()
                     Dim timeSpan As TimeSpan = TimeSpan.FromMilliseconds(duration)
-                    ' The "hh" part holds only 0 to 23 hours and days are dropped, so a 25-hour
-                    ' clip shows as 01:00:00.
-                    Dim formattedTime As String = timeSpan.ToString("hh\:mm\:ss")
+                    ' Days are counted into the hours, so a 25-hour clip shows as 25:00:00.
+                    Dim formattedTime As String = (timeSpan.Days * 24 + timeSpan.Hours).ToString("00") & timeSpan.ToString("\:mm\:ss")
                     ' Values go in column order File, Duration, Resolution; a height of 1080 at 25
                     ' fps reads "1080p25".
                     playlist.Rows.Add(item, formattedTime, reader.GetHeight() & "p" & reader.GetFps())
@@ -74,7 +73,7 @@ Public Class Form1
     Private Sub playlistTimer_Tick(sender As Object, e As EventArgs) Handles playlistTimer.Tick
         Dim posMs As Double = player.PosGet()
         Dim timeSpan As TimeSpan = TimeSpan.FromMilliseconds(posMs)
-        Dim formattedTime As String = timeSpan.ToString("hh\:mm\:ss")
+        Dim formattedTime As String = (timeSpan.Days * 24 + timeSpan.Hours).ToString("00") & timeSpan.ToString("\:mm\:ss")
         lblTime.Text = formattedTime
     End Sub
 

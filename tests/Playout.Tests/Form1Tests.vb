@@ -70,7 +70,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AddFileListsEachChosenFileWithDurationAndResolution()
-        Dim files As String() = {Media("clip1080p25.mp4"), Media("clip720p50.mkv")}
+        Dim files As String() = {Media("clip1080p25.mp4"), Media("clip720p50.mkv"), Media("clip25h.mkv")}
         Dim answer As New Timer() With {.Interval = 500}
         AddHandler answer.Tick,
             Sub()
@@ -87,9 +87,10 @@ Public Class Form1Tests
         Click("btnAdd")
 
         Dim rows As DataGridViewRowCollection = Find(Of DataGridView)("playlist").Rows
-        Assert.Equal(2, rows.Count)
+        Assert.Equal(3, rows.Count)
         Assert.Equal({files(0), "00:00:03", "1080p25"}, rows(0).Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value.ToString()))
         Assert.Equal({files(1), "00:00:02", "720p50"}, rows(1).Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value.ToString()))
+        Assert.Equal({files(2), "25:00:00", "16p25"}, rows(2).Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value.ToString()))
     End Sub
 
     <Fact>
@@ -102,6 +103,12 @@ Public Class Form1Tests
         Pump(2200)
         Assert.Equal(1, PlayerStatus())
         Assert.InRange(form.player.PosGet(), 0, 1000)
+
+        Find(Of DataGridView)("playlist").Rows.Add(Media("clip25h.mkv"), "25:00:00", "16p25")
+        DoubleClickRow(1)
+        form.player.PosSet(TimeSpan.FromHours(24.5).TotalMilliseconds + 500)
+        Pump(1300)
+        Assert.Equal("24:30:01", TimeText)
     End Sub
 
     <Fact>
