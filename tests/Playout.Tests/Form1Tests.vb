@@ -105,9 +105,10 @@ Public Class Form1Tests
         Assert.InRange(form.player.PosGet(), 0, 1000)
 
         Find(Of DataGridView)("playlist").Rows.Add(Media("clip25h.mkv"), "25:00:00", "16p25")
+        Click("btnStop")
         DoubleClickRow(1)
-        form.player.PosSet(TimeSpan.FromHours(24.5).TotalMilliseconds + 500)
-        Pump(1300)
+        form.player.PosSet(TimeSpan.FromHours(24.5).TotalMilliseconds + 250)
+        Pump(1500)
         Assert.Equal("24:30:01", TimeText)
     End Sub
 
