@@ -53,7 +53,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub playlis_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles playlist.CellDoubleClick
+    Private Sub playlist_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles playlist.CellDoubleClick
         ' A double-click on the column header gives RowIndex -1, which is skipped.
         If e.RowIndex >= 0 Then
             ' The path is looked up by the column Name "File" set in the designer, so renaming
