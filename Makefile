@@ -18,5 +18,5 @@ test: build
 	LD_LIBRARY_PATH=$(CURDIR)/stubs/now2sdk xvfb-run -a mono $(XUNIT) $(TESTS)
 
 run: $(NOW2SDK)
-	dotnet build 001_Playout/src/Playout.vbproj
-	LD_LIBRARY_PATH=stubs/now2sdk mono 001_Playout/src/bin/Debug/net48/Playout.exe
+	dotnet build src/Playout/Playout.vbproj
+	LD_LIBRARY_PATH=stubs/now2sdk mono src/Playout/bin/Debug/net48/Playout.exe
